@@ -36,15 +36,16 @@ Public Partial Class OknoInstalatora
         Catch ex As Exception
         End Try
 
-        ' Missing nodes or text that is not a boolean set isProblem, which keeps both buttons
-        ' disabled.
+        ' Missing nodes or text that is not a boolean keep both buttons disabled, also once
+        ' connected.
         Try
             Dim settingsDoc As New Xml.XmlDocument
             settingsDoc.Load("UstawieniaLokalne.xml")
             Me.isInstallEnabled = Convert.ToBoolean(settingsDoc.SelectSingleNode("ustawienia/instalacja").InnerText)
             Me.isUpdateEnabled = Convert.ToBoolean(settingsDoc.SelectSingleNode("ustawienia/aktualizacja").InnerText)
         Catch ex As Exception
-            Me.isProblem = True
+            Me.isInstallEnabled = False
+            Me.isUpdateEnabled = False
         End Try
 
     End Sub
@@ -404,10 +405,13 @@ Public Partial Class OknoInstalatora
         Try
             settingsDoc.Load("Skrypty.xml")
             sqlList = settingsDoc.SelectNodes("skrypty_SQL/plik_skryptu")
-            ' With an empty script list the buttons are disabled, but loading continues.
+            ' With an empty script list the buttons are disabled, also once connected, but loading
+            ' continues.
             If sqlList.Count < 1 Then
                 MessageBox.Show(Me, "Plik konfiguracyny nie zawiera żadnych skryptów do instalacji! Program nie może kontynuować działania!", "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ChangeControlsEnabled(False)
+                Me.isInstallEnabled = False
+                Me.isUpdateEnabled = False
             End If
 
 

@@ -1,0 +1,2 @@
+IF NOT EXISTS (SELECT name FROM master..sysdatabases WHERE name = '$(nazwa_bazy)') CREATE DATABASE [$(nazwa_bazy)]
+GO
