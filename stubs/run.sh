@@ -2,7 +2,7 @@
 # Runs a command with the stand-ins: the Kerberos realm (Windows logon), the SQL Server stand-in on
 # 127.0.0.1:1433 with a new data folder, the sqlcmd stand-in on PATH, and Xvfb when there is no display.
 stubs=$(cd "$(dirname "$0")" && pwd)
-dotnet build -v q "$stubs/SqlServer" >/dev/null && dotnet build -v q "$stubs/Sqlcmd" >/dev/null || exit 1
+dotnet build -v q "$stubs/SqlServer" && dotnet build -v q "$stubs/Sqlcmd" || exit 1
 . "$stubs/kerberos.sh" 2>/dev/null || exit 1
 export PATH=$stubs:$PATH
 data=$(mktemp -d)
