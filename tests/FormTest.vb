@@ -9,7 +9,7 @@ Public MustInherit Class FormTest
     Protected Shared ReadOnly Yes As Action(Of Form) = Sub(box) box.DialogResult = DialogResult.Yes
     Protected Shared ReadOnly No As Action(Of Form) = Sub(box) box.DialogResult = DialogResult.No
 
-    Protected ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
     ' The captions of the modal windows that were shown.
     Protected ReadOnly Shown As New List(Of String)
     Private ReadOnly answers As New Queue(Of Action(Of Form))
@@ -24,12 +24,6 @@ Public MustInherit Class FormTest
         Next
         Environment.CurrentDirectory = Folder
         timer.Start()
-    End Sub
-
-    Protected Sub Answer(ByVal ParamArray actions() As Action(Of Form))
-        For Each action As Action(Of Form) In actions
-            answers.Enqueue(action)
-        Next
     End Sub
 
     Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
@@ -47,7 +41,9 @@ Public MustInherit Class FormTest
     ''' Opens the main window as the program does; the first answer goes to the start warning.
     ''' </summary>
     Protected Function Start(ByVal ParamArray actions() As Action(Of Form)) As OknoInstalatora
-        Answer(actions)
+        For Each action As Action(Of Form) In actions
+            answers.Enqueue(action)
+        Next
         Dim window As New OknoInstalatora()
         window.Show()
         Return window

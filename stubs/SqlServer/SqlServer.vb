@@ -78,7 +78,6 @@ Public Class Session
                 End Select
                 Send(CType(reply.BaseStream, MemoryStream).ToArray())
             Loop
-        Catch ex As EndOfStreamException
         Catch ex As IOException
         Finally
             client.Close()
