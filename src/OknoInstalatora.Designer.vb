@@ -52,6 +52,7 @@ Partial Class OknoInstalatora
         '
         'ButtonNewDataBase
         '
+        Me.ButtonNewDataBase.Enabled = False
         Me.ButtonNewDataBase.Location = New System.Drawing.Point(16, 53)
         Me.ButtonNewDataBase.Name = "ButtonNewDataBase"
         Me.ButtonNewDataBase.Size = New System.Drawing.Size(75, 63)
@@ -61,6 +62,7 @@ Partial Class OknoInstalatora
         '
         'ButtonUpdateDataBase
         '
+        Me.ButtonUpdateDataBase.Enabled = False
         Me.ButtonUpdateDataBase.Location = New System.Drawing.Point(16, 122)
         Me.ButtonUpdateDataBase.Name = "ButtonUpdateDataBase"
         Me.ButtonUpdateDataBase.Size = New System.Drawing.Size(75, 63)

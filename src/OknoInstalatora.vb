@@ -147,6 +147,7 @@ Public Partial Class OknoInstalatora
             While reader.Read
                 dataBases.Add(reader.GetString(0))
             End While
+            reader.Close()
 
             ' With no matching database there is nothing to update, so only a new install stays
             ' possible.
@@ -234,7 +235,7 @@ Public Partial Class OknoInstalatora
                 ' Double quotes are stripped from the server address so it stays inside its quoted
                 ' -S argument. Script paths are relative to the working directory. The database
                 ' name reaches the scripts as the sqlcmd variable nazwa_bazy.
-                Dim arguments As String = "-S """ + Replace(serverAddress, """", "") + """ -i """ + Path.Combine("Skrypty", actSqlFileName) + """ -v nazwa_bazy= " + databaseName
+                Dim arguments As String = "-S """ + Replace(serverAddress, """", "") + """ -i """ + Path.Combine("Skrypty", actSqlFileName) + """ -v nazwa_bazy=""" + databaseName + """"
                 Dim sqlcmd As New ProcessStartInfo("sqlcmd", arguments)
                 sqlcmd.RedirectStandardOutput = True
                 sqlcmd.UseShellExecute = False
@@ -254,13 +255,15 @@ Public Partial Class OknoInstalatora
                 ' A script counts as failed when sqlcmd exits non-zero or its output contains any
                 ' of these exact, case-sensitive substrings. The first failure returns at once, so
                 ' the remaining scripts are not run.
-                If (proc.ExitCode <> 0) Or output.Contains("Insert Error") Or output.Contains("cannot") Or output.Contains("msg") Then
+                If (proc.ExitCode <> 0) Or output.Contains("Insert Error") Or output.Contains("cannot") Or output.Contains("Msg") Then
+                    proc.Close()
                     log.Write("Instalacja skryptu: " + actSqlFileName + " zakończyła się niepowodzeniem" + Environment.NewLine)
                     log.Write("---------------------------------------------------------------------------" + Environment.NewLine)
                     log.Close()
                     WriteMessage("Instalacja skryptu: " + actSqlFileName + " zakończyła się niepowodzeniem", EStatus.FAIL, -1)
                     Return False
                 Else
+                    proc.Close()
                     ' Percent of scripts done, e.g. the 2nd of 4 scripts gives 2 / 4 * 100 = 50.
                     WriteMessage("Instalacja skryptu: " + actSqlFileName + " zakończyła się powodzeniem", EStatus.OK, CInt(Convert.ToDouble(i + 1) / Convert.ToDouble(sqlFilesList.Count) * 100))
                 End If
@@ -421,8 +424,8 @@ Public Partial Class OknoInstalatora
                 sqlFilesList.Add(sqlList.Item(i).InnerText)
             Next
 
-            ' Connects on start only when the settings hold an address. Otherwise the user picks
-            ' one with the change button.
+            ' Connects on start only when the settings hold an address. Otherwise the buttons stay
+            ' disabled until the user picks one with the change button.
             If Not String.IsNullOrEmpty(Me.serverAddress) Then
                 Me.ConnectToDataBase()
             End If

@@ -35,7 +35,7 @@ Public Class OknoWyborBazyDanych
             Me.Close()
         Else
             MessageBox.Show(Me, "Proszę wprowadzić adres serwera bazy danych.", "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            DialogResult = Windows.Forms.DialogResult.Cancel
+            DialogResult = Windows.Forms.DialogResult.None
         End If
     End Sub
 End Class

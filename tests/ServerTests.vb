@@ -39,19 +39,28 @@ Public Class ServerTests
     <Fact>
     Public Sub ChangeServer()
         Setting("adres_serwera", "")
-        Dim window As OknoInstalatora = Start(Yes, Address("localhost"), Address(""), Yes, Address("localhost,1"))
+        Dim afterEmpty As DialogResult
+        Dim window As OknoInstalatora = Start(Yes, Address("localhost"), Sub(dialog)
+                                                                             Address("")(dialog)
+                                                                             afterEmpty = dialog.DialogResult
+                                                                             Address("localhost,1")(dialog)
+                                                                         End Sub, Yes)
+        Assert.False(window.ButtonNewDataBase.Enabled)
         window.ButtonChange.PerformClick()
         Assert.Equal("localhost", window.TextBox1.Text)
         Assert.Equal("Połączono z serwerem bazy danych", Rows(window).Last())
+        Assert.True(window.ButtonNewDataBase.Enabled)
 
+        ' An empty address is refused with a warning and the dialog stays open for another one.
         window.ButtonChange.PerformClick()
         Assert.Equal("Błąd", Shown.Last())
-        Assert.Equal("Adres serwera nie został zmieniony", Rows(window).Last())
-
-        window.ButtonChange.PerformClick()
+        Assert.Equal(DialogResult.None, afterEmpty)
         Assert.Equal("Połączenie z serwerem nie powiodło się!", Rows(window).Last())
         Assert.False(window.ButtonNewDataBase.Enabled)
         Assert.False(window.ButtonUpdateDataBase.Enabled)
+
+        window.ButtonChange.PerformClick()
+        Assert.Equal("Adres serwera nie został zmieniony", Rows(window).Last())
     End Sub
 
     <Fact>
