@@ -24,7 +24,7 @@ Public Class OknoAktualizacjaBazy
             Me.Close()
         Else
             MessageBox.Show(Me, "Proszę wybrać bazę danych do aktualizacji.", "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            DialogResult = Windows.Forms.DialogResult.Cancel
+            DialogResult = Windows.Forms.DialogResult.None
         End If
     End Sub
 End Class

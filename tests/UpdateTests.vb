@@ -29,9 +29,15 @@ Public Class UpdateTests
     Public Sub OkWithNothingChosenIsRefused()
         Prefix("Refused_")
         Query("CREATE DATABASE [Refused_]")
-        Dim window As OknoInstalatora = Start(Yes, Sub(dialog) CType(dialog, OknoAktualizacjaBazy).ButtonOk.PerformClick(), Yes)
+        Dim afterNothing As DialogResult
+        Dim window As OknoInstalatora = Start(Yes, Sub(dialog)
+                                                       CType(dialog, OknoAktualizacjaBazy).ButtonOk.PerformClick()
+                                                       afterNothing = dialog.DialogResult
+                                                       dialog.DialogResult = DialogResult.Cancel
+                                                   End Sub, Yes)
         window.ButtonUpdateDataBase.PerformClick()
         Assert.Equal("Błąd", Shown.Last())
+        Assert.Equal(DialogResult.None, afterNothing)
         Assert.DoesNotContain("Aktualizacja bazy danych:", String.Join("", Rows(window)))
         Assert.False(File.Exists("Log.txt"))
     End Sub
