@@ -94,20 +94,19 @@ Public Partial Class OknoInstalatora
         End Select
     End Function
 
-    Public Function PrepareConnectionString() As String
-        Dim query As String = prefix
-        Dim bExist As Boolean = True
+    Public Function PrepareDatabaseListQuery() As String
+        Dim isFirstPrefix As Boolean = True
         Dim actualQuery As String = "SELECT name FROM master..sysdatabases WHERE "
 
         ' Relies on prefixes holding at least one entry, which the Load handler ensures after
         ' reading the settings.
         For Each actualPrefix As String In prefixes
-            If (bExist) Then
+            If (isFirstPrefix) Then
                 ' Quotes are doubled to keep the prefix inside the SQL literal, and % matches any
                 ' name starting with it. For prefixes A_ and B_ this gives "name LIKE 'A_%' or
                 ' name LIKE 'B_%'". In LIKE an underscore also matches any single character.
                 actualQuery += "name LIKE '" & Replace(actualPrefix, "'", "''") & "%'"
-                bExist = False
+                isFirstPrefix = False
             Else
                 actualQuery += " or name LIKE '" & Replace(actualPrefix, "'", "''") & "%'"
             End If
@@ -139,7 +138,7 @@ Public Partial Class OknoInstalatora
             Dim newCommand As New SqlCommand
             newCommand = sqlConnection.CreateCommand
 
-            newCommand.CommandText = PrepareConnectionString()
+            newCommand.CommandText = PrepareDatabaseListQuery()
 
             Dim reader As SqlDataReader = newCommand.ExecuteReader()
 
