@@ -135,8 +135,7 @@ Public Partial Class OknoInstalatora
 
             WriteMessage("Połączono z serwerem bazy danych", EStatus.OK, -1)
 
-            Dim newCommand As New SqlCommand
-            newCommand = sqlConnection.CreateCommand
+            Dim newCommand As SqlCommand = sqlConnection.CreateCommand
 
             newCommand.CommandText = PrepareDatabaseListQuery()
 
@@ -264,7 +263,7 @@ Public Partial Class OknoInstalatora
                 Else
                     proc.Close()
                     ' Percent of scripts done, e.g. the 2nd of 4 scripts gives 2 / 4 * 100 = 50.
-                    WriteMessage("Instalacja skryptu: " + actSqlFileName + " zakończyła się powodzeniem", EStatus.OK, CInt(Convert.ToDouble(i + 1) / Convert.ToDouble(sqlFilesList.Count) * 100))
+                    WriteMessage("Instalacja skryptu: " + actSqlFileName + " zakończyła się powodzeniem", EStatus.OK, CInt((i + 1) / sqlFilesList.Count * 100))
                 End If
             Next
         Catch ex As Exception
