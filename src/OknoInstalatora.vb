@@ -353,8 +353,8 @@ Public Partial Class OknoInstalatora
         End Try
 
         Try
-            Dim diretory As New IO.DirectoryInfo(My.Application.Info.DirectoryPath)
-            Dim files As IO.FileInfo() = diretory.GetFiles("Skrypty.xml")
+            Dim directory As New IO.DirectoryInfo(My.Application.Info.DirectoryPath)
+            Dim files As IO.FileInfo() = directory.GetFiles("Skrypty.xml")
 
             For i As Int16 = 0 To files.Length - 1
                 files(i).Delete()
