@@ -16,13 +16,13 @@ Public Class OknoWyborBazyDanych
     End Sub
 
     ''' <summary>
-    ''' The parameter shadows the field; it only prefills the text box, so ServerAddress stays
-    ''' Nothing until OK accepts the text.
+    ''' The address only prefills the text box, so ServerAddress stays Nothing until OK accepts
+    ''' the text.
     ''' </summary>
-    Public Sub New(ByVal _serverAddress As String)
+    Public Sub New(ByVal serverAddress As String)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        Me.TextBox1.Text = _serverAddress
+        Me.TextBox1.Text = serverAddress
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub
